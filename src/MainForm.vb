@@ -67,13 +67,13 @@ Public Class MainForm
                 Select Case myFlickrSettings.SelectSingleNode("//rsp/@stat").InnerText
                     Case "ok"
                         USER_ID = myFlickrSettings.SelectSingleNode("//user/@id").InnerText
+                        Me.TextBox2.Text = myFlickrSettings.SelectSingleNode("//username").InnerText
                     Case "fail"
                         MsgBox(myFlickrSettings.SelectSingleNode("//err/@msg").InnerText, MsgBoxStyle.Information, "FlickrCrawler User Verification")
                     Case Else
                         MsgBox("Unspecified error occurred - check FlickrCrawlerUserInfo.xml for more info.", MsgBoxStyle.Information, "FlickrCrawler User Verification")
                         Exit Sub
                 End Select
-                Me.TextBox2.Text = myFlickrSettings.SelectSingleNode("//username").InnerText
             Else
                 MsgBox("Unspecified error occurred - check FlickrCrawlerUserInfo.xml for more info.", MsgBoxStyle.Information, "FlickrCrawler User Verification")
                 Exit Sub
@@ -144,7 +144,7 @@ Public Class MainForm
             tmpStr = tmpStr & "<" & CStr("small") & "/>"
         End If
         If Me.cbComments.Checked Then
-            tmpStr = tmpStr & "<" & CStr("mediun") & "/>"
+            tmpStr = tmpStr & "<" & CStr("medium") & "/>"
         End If
         If Me.cbSmall.Checked Then
             tmpStr = tmpStr & "<" & CStr("large") & "/>"
