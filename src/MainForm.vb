@@ -232,6 +232,7 @@ Public Class MainForm
                     myPhotoSetRequest.Method = "GET"
                     Dim myPhotoSetResponse As System.IO.StreamReader = New System.IO.StreamReader(myPhotoSetRequest.GetResponse.GetResponseStream())
                     Dim rawFlickrSetIndex As Object = myPhotoSetResponse.ReadToEnd
+                    myPhotoSetResponse.Close()
                     myFlickrSets.LoadXml(rawFlickrSetIndex)
                     myFlickrSets.Save(Me.PATH & "\photosets_flickr.xml")
                 End If
@@ -243,6 +244,7 @@ Public Class MainForm
             myPhotoSetRequest.Method = "GET"
             Dim myPhotoSetResponse As System.IO.StreamReader = New System.IO.StreamReader(myPhotoSetRequest.GetResponse.GetResponseStream())
             Dim rawFlickrSetIndex As Object = myPhotoSetResponse.ReadToEnd
+            myPhotoSetResponse.Close()
             myFlickrSets.LoadXml(rawFlickrSetIndex)
             myFlickrSets.Save(Me.PATH & "\photosets_flickr.xml")
         End If
@@ -360,6 +362,7 @@ Public Class MainForm
         myRequest.Method = "GET"
         Dim myResponse As System.IO.StreamReader = New System.IO.StreamReader(myRequest.GetResponse.GetResponseStream())
         Dim myXmlReader As Object = myResponse.ReadToEnd
+        myResponse.Close()
         myFlickrUser.LoadXml(myXmlReader)
         myFlickrUser.Save(Me.PATH & "\FlickrCrawlerUserInfo.xml")
         Return myFlickrUser

@@ -63,6 +63,7 @@ Public Class PhotoTab
             request.Method = "GET"
             sr = New StreamReader(request.GetResponse.GetResponseStream)
             response = sr.ReadToEnd
+            sr.Close()
             XmlDoc.LoadXml(response)
             XmlDoc.Save(xml_path)
         Else

@@ -132,7 +132,9 @@ Public Class ProgressBar
             Request = WebRequest.Create(URL)
             Request.Method = "GET"
 
-            Dim photoResult As String = New StreamReader(Request.GetResponse.GetResponseStream).ReadToEnd
+            Dim photoReader As New StreamReader(Request.GetResponse.GetResponseStream)
+            Dim photoResult As String = photoReader.ReadToEnd
+            photoReader.Close()
             xml.LoadXml(photoResult)
             ' Save the file
             xml.Save(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & API_KEY & ".xml")
@@ -184,7 +186,7 @@ Public Class ProgressBar
                     Dim Request2 As HttpWebRequest = WebRequest.Create("http://farm" & farm & ".static.flickr.com/" & server & "/" & photoid & "_" & secret & "_s.jpg")
                     Dim Response2 As HttpWebResponse = Request2.GetResponse
                     Dim bmp As System.Drawing.Image = Image.FromStream(Response2.GetResponseStream())
-                    bmp.Save(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & photoid & "_" & secret & "_s.jpg")
+                    bmp.Save(IO.Path.GetFullPath(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & photoid & "_" & secret & "_s.jpg"))
                 End If
 
 
@@ -287,7 +289,9 @@ Public Class SetInfo
             request = WebRequest.Create(URL)
             request.Method = "GET"
 
-            responseData = New StreamReader(request.GetResponse.GetResponseStream).ReadToEnd
+            Dim responseReader As New StreamReader(request.GetResponse.GetResponseStream)
+            responseData = responseReader.ReadToEnd
+            responseReader.Close()
             xml.LoadXml(responseData)
             xml.Save(PATH & "\" & PhotoSetTitle & "\flickr.photos.getInfo." & photo_id & ".xml")
         End If
@@ -315,22 +319,22 @@ Public Class SetInfo
             ' the normal secret. Every size is saved as "<id>_<secret>-<suffix>.jpg".
             If photosuffix = 4 Then
                 img_orig = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & orig_secret & "_o.jpg")
-                img_orig.Save(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg")
+                img_orig.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
             Else
                 If photosuffix = 1 Then
                     img_med = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & "_m.jpg")
-                    img_med.Save(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg")
+                    img_med.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
 
                 End If
 
                 If photosuffix = 2 Then
                     img_sample = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & ".jpg")
-                    img_sample.Save(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg")
+                    img_sample.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
                 End If
 
                 If photosuffix = 3 Then
                     img_large = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & "_b.jpg")
-                    img_large.Save(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg")
+                    img_large.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
                 End If
             End If
         End If
