@@ -379,8 +379,8 @@ Public Class MainForm
     ''' With MaxThreads 10 and 25 sets, three calls start 1-10, 11-20 and then 21-25.
     ''' </summary>
     Public Sub ArchiveAllSets()
-        ' Menu items 1 through Count - 1 are treated as sets; item 0 is skipped by both loops.
-        Dim NumFlickrSets As Integer = CInt(Me.SetsToolStripMenuItem.DropDownItems.Count) - 1
+        ' Every menu item is a set; set number set_cursor is menu item set_cursor - 1.
+        Dim NumFlickrSets As Integer = CInt(Me.SetsToolStripMenuItem.DropDownItems.Count)
         Dim NumThreadAllowed As Long = MaxThreads.Value
         Dim set_cursor As Integer
 
@@ -393,7 +393,7 @@ Public Class MainForm
             ' Math.Min keeps the last batch inside the list, running 21 to 25 rather than 21 to
             ' 30.
             For set_cursor = ThreadStart To Math.Min(NumThreadAllowed * ThreadCycle, NumFlickrSets)
-                Dim myMenuItem As System.Windows.Forms.ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Item(set_cursor)
+                Dim myMenuItem As System.Windows.Forms.ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Item(set_cursor - 1)
 
                 If Not myMenuItem Is Nothing Then
                     Dim newButton As New ProgressBar()
@@ -417,7 +417,7 @@ Public Class MainForm
         Else
 
             For set_cursor = 1 To NumFlickrSets
-                Dim myMenuItem As System.Windows.Forms.ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Item(set_cursor)
+                Dim myMenuItem As System.Windows.Forms.ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Item(set_cursor - 1)
 
                 Dim newButton As New ProgressBar()
                 Call SetupSetInfo(newButton, myMenuItem.Name, myMenuItem.Tag)
@@ -485,6 +485,7 @@ Public Class MainForm
     Private Sub RunUnattended()
         Me.Unattended = True
         Call Me.ReloadSets()
+        Me.PendingThreads = True
         Call Me.ArchiveAllSets()
     End Sub
 
