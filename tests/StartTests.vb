@@ -12,13 +12,17 @@ Public Class StartTests
              End Sub)
     End Sub
 
+    ''' <summary>Mono's local event log keeps its entries as files under the folder given.</summary>
     <Fact>
-    Public Sub SavedOkReplySetsUserAndName()
+    Public Sub SavedOkReplySetsUserAndNameAndLogsTheStart()
         OnUi(Sub()
+                 Dim log As String = NewFolder()
+                 Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & log)
                  Dim form As MainForm = StartAsAlice(NewFolder())
                  Assert.Equal(AliceId, form.USER_ID)
                  Assert.Equal("alice", form.TextBox2.Text)
                  Assert.Empty(Messages)
+                 Assert.Contains(Directory.GetFiles(log, "*.log", SearchOption.AllDirectories), Function(f) File.ReadAllText(f).Contains("FlickrCrawler Started"))
              End Sub)
     End Sub
 
