@@ -431,13 +431,13 @@ Public Class MainForm
 
     End Sub
     Private Sub ArchiveCurrentSetToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ArchiveCurrentSetToolStripMenuItem1.Click
-        'create a new progresbar for all photos in current tabpage:
-        Dim newProgressbar As New ProgressBar()
         ' Tag is Nothing on tabs without a set, and Nothing compares equal to "" here, so the
         ' settings tab shows the message.
         If Me.TabControl1.SelectedTab.Tag = "" Then
             MsgBox("No Set Selected", MsgBoxStyle.Information)
         Else
+            'create a new progresbar for all photos in current tabpage:
+            Dim newProgressbar As New ProgressBar()
             Call SetupSetInfo(newProgressbar, Me.TabControl1.SelectedTab.Text, Me.TabControl1.SelectedTab.Tag)
             newProgressbar.MySetInfo.ArchiveSet = True
             newProgressbar.Show()

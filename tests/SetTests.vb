@@ -75,7 +75,10 @@ Public Class SetTests
              End Sub)
     End Sub
 
-    ''' <summary>A batch of Maximum Threads sets starts when the last batch is done; 0 starts all.</summary>
+    ''' <summary>
+    ''' A batch of Maximum Threads sets starts when the last batch is done; 0 starts all. "No Set
+    ''' Selected" before it leaves no window counted.
+    ''' </summary>
     <Theory>
     <InlineData(2, 2)>
     <InlineData(0, 3)>
@@ -87,6 +90,9 @@ Public Class SetTests
                      form.cbSmall.Checked = True
                      form.MaxThreads.Value = limit
                      form.SetsToolStripMenuItem.PerformClick()
+                     form.TabControl1.SelectedIndex = 0
+                     form.ArchiveCurrentSetToolStripMenuItem1.PerformClick()
+                     Assert.Equal("No Set Selected", Messages.Single())
                      form.ArchiveAllSetsToolStripMenuItem1.PerformClick()
                      Assert.Equal(batch, form.ActiveThreads)
                      Dim most As Long = 0
