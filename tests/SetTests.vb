@@ -106,6 +106,23 @@ Public Class SetTests
              End Sub)
     End Sub
 
+    ''' <summary>Cancel once the run has started closes the window, opens no tab and uncounts it.</summary>
+    <Fact>
+    Public Sub CancelStopsTheRun()
+        OnUi(Sub()
+                 Using New Service()
+                     Dim form As MainForm = StartAsAlice(NewFolder())
+                     form.SetsToolStripMenuItem.PerformClick()
+                     form.SetsToolStripMenuItem.DropDownItems(0).PerformClick()
+                     Dim window As ProgressBar = Application.OpenForms.OfType(Of ProgressBar)().Single()
+                     AddHandler window.bgrLongProcess.ProgressChanged, Sub() If window.btnCancel.Enabled Then window.btnCancel.PerformClick()
+                     PumpUntil(Function() window.IsDisposed)
+                     PumpUntil(Function() form.ActiveThreads = 0, 5)
+                     Assert.Empty(form.TabControl1.TabPages.OfType(Of PhotoTab)())
+                 End Using
+             End Sub)
+    End Sub
+
     <Fact>
     Public Sub UnattendedArchivesEverySetThenCloses()
         OnUi(Sub()
