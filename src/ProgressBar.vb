@@ -71,8 +71,8 @@ Public Class ProgressBar
         Hide()
 
         ' btnCancel is still enabled only when the user did not cancel. A tab is opened only for a
-        ' completed, non-archiving run.
-        If btnCancel.Enabled = True And MySetInfo.ArchiveSet = False Then
+        ' completed, non-archiving run that raised no error.
+        If btnCancel.Enabled = True And MySetInfo.ArchiveSet = False And e.Error Is Nothing Then
             MainForm.AddPhotoTab(MySetInfo.PhotoSetID, MySetInfo.PhotoSetTitle)
         End If
         

@@ -3,12 +3,14 @@ Imports System.Reflection
 ''' <summary>Open a set, view a photo, archive the current set, all sets, and the unattended run.</summary>
 Public Class SetTests
 
+    ''' <summary>A set whose index can't be fetched opens no tab.</summary>
     <Fact>
     Public Sub OpenSetFromMenuAndFromPhotosetsTab()
         OnUi(Sub()
+                 Dim form As MainForm
                  Using New Service()
                      Dim dir As String = NewFolder()
-                     Dim form As MainForm = StartAsAlice(dir)
+                     form = StartAsAlice(dir)
                      Dim trip As PhotoTab = OpenTrip(form)
                      Assert.Equal("721", trip.Tag)
                      Assert.Equal(2, trip.ListView1.Items.Count)
@@ -17,6 +19,9 @@ Public Class SetTests
                      DoubleClick(form.TabControl1.TabPages.OfType(Of PhotoSetTab)().Single().ListView1, 1)
                      Assert.Single(SetTab(form, "Home").ListView1.Items)
                  End Using
+                 form.SetsToolStripMenuItem.DropDownItems(2).PerformClick()
+                 PumpUntil(Function() form.ActiveThreads = 0)
+                 Assert.DoesNotContain(form.TabControl1.TabPages.OfType(Of PhotoTab)(), Function(t) t.Text = "Birds")
              End Sub)
     End Sub
 
