@@ -169,14 +169,18 @@ Public Class MainForm
     End Sub
     'Display a jpg
     Public Function GetImage(ByVal URL As String) As Image
-        ' Image.FromStream needs its stream open for the life of the image, so the response stream
-        ' is not closed here.
+        ' Image.FromStream needs its stream open for the life of the image, so the reply is copied
+        ' into memory and the response is closed.
         Dim request As System.Net.HttpWebRequest
         Dim response As System.Net.HttpWebResponse
         Dim img As Image
+        Dim data As New IO.MemoryStream
         request = System.Net.WebRequest.Create(URL)
         response = request.GetResponse
-        img = Image.FromStream(response.GetResponseStream)
+        response.GetResponseStream.CopyTo(data)
+        response.Close()
+        data.Position = 0
+        img = Image.FromStream(data)
         Return img
     End Function
 

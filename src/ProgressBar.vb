@@ -187,6 +187,8 @@ Public Class ProgressBar
                     Dim Response2 As HttpWebResponse = Request2.GetResponse
                     Dim bmp As System.Drawing.Image = Image.FromStream(Response2.GetResponseStream())
                     bmp.Save(IO.Path.GetFullPath(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & photoid & "_" & secret & "_s.jpg"))
+                    bmp.Dispose()
+                    Response2.Close()
                 End If
 
 
@@ -320,21 +322,25 @@ Public Class SetInfo
             If photosuffix = 4 Then
                 img_orig = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & orig_secret & "_o.jpg")
                 img_orig.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
+                img_orig.Dispose()
             Else
                 If photosuffix = 1 Then
                     img_med = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & "_m.jpg")
                     img_med.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
+                    img_med.Dispose()
 
                 End If
 
                 If photosuffix = 2 Then
                     img_sample = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & ".jpg")
                     img_sample.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
+                    img_sample.Dispose()
                 End If
 
                 If photosuffix = 3 Then
                     img_large = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & "_b.jpg")
                     img_large.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
+                    img_large.Dispose()
                 End If
             End If
         End If
@@ -346,7 +352,13 @@ Public Class SetInfo
         Dim Request As HttpWebRequest = WebRequest.Create(URL)
         Dim Response As HttpWebResponse = Request.GetResponse
 
-        GetImage = Image.FromStream(Response.GetResponseStream)
+        ' The image needs its stream for its whole life, so the reply is copied and the response
+        ' closed.
+        Dim Data As New MemoryStream
+        Response.GetResponseStream.CopyTo(Data)
+        Response.Close()
+        Data.Position = 0
+        GetImage = Image.FromStream(Data)
 
     End Function
 
