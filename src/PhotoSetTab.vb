@@ -71,7 +71,7 @@ Public Class PhotoSetTab
                 imgs = ParentForm.GetImage(pic_url)
                 imgs.Save(thumb_path)
             Else
-                imgs = Image.FromFile(thumb_path)
+                imgs = Image.FromStream(New MemoryStream(File.ReadAllBytes(thumb_path)))
             End If
             imgList.Images.Add(imgs)
             ParentForm.ToolStripProgressBar1.Increment(1)

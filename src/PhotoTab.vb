@@ -96,11 +96,13 @@ Public Class PhotoTab
                     img_url = "http://farm" & farm_id & ".static.flickr.com/" & server_id & "/" & photo_id & "_" & secret_id & "_s.jpg"
                     imgs = ParentForm.GetImage(img_url)
                     imgs.Save(thumb_path)
+                    imgs.Dispose()
                 End If
                 ParentForm.ToolStripProgressBar1.Increment(1)
                 ' The image is always read back from disk, so a freshly downloaded thumbnail goes
                 ' through the same path as a cached one.
-                imgs = Image.FromFile(thumb_path)
+                ' Reading the file's bytes keeps the file from being held open.
+                imgs = Image.FromStream(New MemoryStream(File.ReadAllBytes(thumb_path)))
                 imgList.Images.Add(imgs)
                 ListView1.Items.Add(photo_id, title, imgList.Images.Count - 1)
                 ' Tag holds the cache-relative stem "title\id_secret", which the picture view
