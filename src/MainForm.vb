@@ -390,9 +390,9 @@ Public Class MainForm
 
         ' A limit of 0, or no more sets than the limit, starts every set in one call.
         If NumThreadAllowed > 0 And NumFlickrSets > NumThreadAllowed Then
-            ' CInt rounds halves to the nearest even integer, so 25 / 10 = 2.5 gives 2, and adding
-            ' 1 makes 3 cycles.
-            Dim ThreadCycleLimit As Long = CInt(NumFlickrSets / NumThreadAllowed) + 1
+            ' One cycle per started batch, rounded up, so 25 / 10 = 2.5 makes 3 cycles and 20 / 10
+            ' makes 2.
+            Dim ThreadCycleLimit As Long = Math.Ceiling(NumFlickrSets / NumThreadAllowed)
 
             ' Math.Min keeps the last batch inside the list, running 21 to 25 rather than 21 to
             ' 30.

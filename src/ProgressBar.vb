@@ -77,8 +77,8 @@ Public Class ProgressBar
         End If
         
         MainForm.ActiveThreads -= 1
-        ' The count is read once, so both checks below use the value from before ArchiveAllSets
-        ' runs.
+        ' The count is read before ArchiveAllSets runs; the close check below reads it again, so
+        ' the windows of a batch that ArchiveAllSets starts keep the program open.
         Dim active As Long = MainForm.ActiveThreads
         ' The queued archive starts only after the last open progress window finishes.
         If MainForm.PendingThreads = True And active = 0 Then
@@ -89,7 +89,7 @@ Public Class ProgressBar
         Dispose()
 
         ' In unattended mode the main form closes once no window is active and nothing is pending.
-        If MainForm.Unattended = True And MainForm.PendingThreads = False And active = 0 Then
+        If MainForm.Unattended = True And MainForm.PendingThreads = False And MainForm.ActiveThreads = 0 Then
             MainForm.Dispose()
         End If
     End Sub
