@@ -331,11 +331,11 @@ Public Class MainForm
             Dim FlickrApiMethod As String = "flickr.people.findByEmail"
             ' GetXmlRequest also saves the reply as FlickrCrawlerUserInfo.xml, which MainForm_Load
             ' reads on the next start.
-            myFlickrUser = Me.GetXmlRequest("http://api.flickr.com/services/rest/?method=" & FlickrApiMethod & "&api_key=" & Me.API_KEY & "&find_email=" & Me.TextBox2.Text)
+            myFlickrUser = Me.GetXmlRequest("http://api.flickr.com/services/rest/?method=" & FlickrApiMethod & "&api_key=" & Me.API_KEY & "&find_email=" & Uri.EscapeDataString(Me.TextBox2.Text))
             FlickrXmlResp = myFlickrUser.SelectSingleNode("//rsp/@stat").InnerText
         ElseIf Me.RadioButton2.Checked = True Then
             Dim FlickrApiMethod As String = "flickr.people.findByUsername"
-            myFlickrUser = Me.GetXmlRequest("http://api.flickr.com/services/rest/?method=" & FlickrApiMethod & "&api_key=" & Me.API_KEY & "&username=" & Me.TextBox2.Text)
+            myFlickrUser = Me.GetXmlRequest("http://api.flickr.com/services/rest/?method=" & FlickrApiMethod & "&api_key=" & Me.API_KEY & "&username=" & Uri.EscapeDataString(Me.TextBox2.Text))
             FlickrXmlResp = myFlickrUser.SelectSingleNode("//rsp/@stat").InnerText
         Else
             MsgBox("Please select whether you are searching by username or email", MsgBoxStyle.Information, "FlickrCrawler User Verification")
