@@ -110,12 +110,9 @@ Public Class ProgressBar
 
         bgrLongProcess.WorkerReportsProgress = True
 
-        ' This constant only names the cached index file.
-        Const API_KEY As String = "flickr.photosets.getPhotos"
+        Const SetIndexName As String = "flickr.photosets.getPhotos"
 
-        Dim URL As String = MySetInfo.URL
-
-        If Not IsInsideSetFolder(MySetInfo, API_KEY & ".xml") Then
+        If Not IsInsideSetFolder(MySetInfo, SetIndexName & ".xml") Then
             Return
         End If
 
@@ -125,11 +122,11 @@ Public Class ProgressBar
 
         ' The index is fetched again when archiving, so new photos are picked up. Otherwise a
         ' cached index is reused.
-        If MySetInfo.ArchiveSet = True Or IO.File.Exists(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & "flickr.photosets.getPhotos.xml") = False Then
+        If MySetInfo.ArchiveSet = True Or IO.File.Exists(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & SetIndexName & ".xml") = False Then
             Status = "Downloading Latest Set Index"
             bgrLongProcess.ReportProgress(0, Status)
 
-            Request = WebRequest.Create(URL)
+            Request = WebRequest.Create(MySetInfo.URL)
             Request.Method = "GET"
 
             Dim photoReader As New StreamReader(Request.GetResponse.GetResponseStream)
@@ -137,18 +134,16 @@ Public Class ProgressBar
             photoReader.Close()
             xml.LoadXml(photoResult)
             ' Save the file
-            xml.Save(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & API_KEY & ".xml")
+            xml.Save(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & SetIndexName & ".xml")
 
         Else
-            xml.Load(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & API_KEY & ".xml")
+            xml.Load(MySetInfo.PATH & "\" & MySetInfo.PhotoSetTitle & "\" & SetIndexName & ".xml")
 
         End If
 
         If xml.SelectNodes("//photo") IsNot Nothing Then
             ' An empty set gives a count of 0, so the loop never runs and the division by setCount
             ' is never reached.
-            Dim max As Long = xml.SelectNodes("//photo").Count
-
             Dim setCount As Integer = xml.SelectNodes("//photo").Count
 
             Dim setnode As XmlNode
@@ -196,7 +191,7 @@ Public Class ProgressBar
                     If MySetInfo.PhotoDetails = True Then
                         Status = "Photo " & photoCount & " of " & setCount & " Saving Photo Detatils"
                         bgrLongProcess.ReportProgress((100 * photoCount) / setCount, Status)
-                        MySetInfo.SavePhotoInfoXML((photoid))
+                        MySetInfo.SavePhotoInfoXML(photoid)
                     End If
 
                     If MySetInfo.PhotoSizeSmall = True Then
@@ -304,10 +299,10 @@ Public Class SetInfo
     End Sub
 
     Public Sub ArchivePhoto(ByVal farm As String, ByVal srvr As String, ByVal photo_id As String, ByVal orig_secret As String, ByVal secret As String, ByVal size As String, ByVal photosuffix As String)
-        Dim img_sample As Object
-        Dim img_med As Object
-        Dim img_large As Object
-        Dim img_orig As Object
+        Dim img_small As Image
+        Dim img_med As Image
+        Dim img_large As Image
+        Dim img_orig As Image
 
         If Not IsInsideSetFolder(photo_id & "_" & secret & "-" & photosuffix & ".jpg") Then
             Return
@@ -325,16 +320,16 @@ Public Class SetInfo
                 img_orig.Dispose()
             Else
                 If photosuffix = 1 Then
-                    img_med = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & "_m.jpg")
-                    img_med.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
-                    img_med.Dispose()
+                    img_small = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & "_m.jpg")
+                    img_small.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
+                    img_small.Dispose()
 
                 End If
 
                 If photosuffix = 2 Then
-                    img_sample = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & ".jpg")
-                    img_sample.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
-                    img_sample.Dispose()
+                    img_med = GetImage("http://farm" & farm & ".static.flickr.com/" & srvr & "/" & photo_id & "_" & secret & ".jpg")
+                    img_med.Save(IO.Path.GetFullPath(PATH & "\" & PhotoSetTitle & "\" & photo_id & "_" & secret & "-" & photosuffix & ".jpg"))
+                    img_med.Dispose()
                 End If
 
                 If photosuffix = 3 Then
