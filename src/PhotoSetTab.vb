@@ -35,7 +35,6 @@ Public Class PhotoSetTab
         Dim imgs As System.Drawing.Image
         Dim pic_url As String
         Dim imgList As System.Windows.Forms.ImageList = New ImageList
-        Dim cnt As Int32
         Dim photo_count As Int64
         Dim node_count As Integer
         Dim farm_id As String
@@ -62,7 +61,6 @@ Public Class PhotoSetTab
             title = ParentForm.ReplaceSpecialChars(oPhotoSetNode.SelectSingleNode("title").InnerText)
             photos = oPhotoSetNode.SelectSingleNode("@photos").Value
             photo_count = photo_count + photos
-            cnt += 1
             ' Set thumbnails are cached flat in the cache folder as primary_secret_s.jpg. They are
             ' downloaded only when that file is missing.
             Dim thumb_path As String = CachePath(ParentForm.PATH, primary_id & "_" & secret_id & "_s.jpg")

@@ -51,9 +51,7 @@ Public Class PhotoTab
         Dim photo_id As String
         Dim secret_id As String
         Dim title As String
-        Dim counter As Long
         ParentForm.ToolStripProgressBar1.Value = 0
-        ParentForm.ToolStripProgressBar1.Invalidate()
         ParentForm.ToolStripProgressBar1.Invalidate()
         ' The getPhotos response is cached in a subfolder named after the set title, not its id.
         ' Once the file exists, later loads read it and skip the web request.
@@ -75,8 +73,6 @@ Public Class PhotoTab
         ParentForm.ToolStripProgressBar1.Invalidate()
         ParentForm.ToolStripProgressBar1.Maximum = photos
         If Not XmlDoc.SelectNodes("//photo") Is Nothing Then
-            Dim cnt As Long = XmlDoc.SelectNodes("//photo").Count
-
             Dim imgList As System.Windows.Forms.ImageList = New ImageList
             imgList.ImageSize = New Size(75, 75)
             ListView1.LargeImageList = imgList
@@ -88,7 +84,6 @@ Public Class PhotoTab
                 secret_id = oNode.SelectSingleNode("@secret").Value
                 server_id = oNode.SelectSingleNode("@server").Value
                 photo_id = oNode.SelectSingleNode("@id").Value
-                counter += 1
                 ' CachePath throws if a title or id would place the thumbnail outside the cache
                 ' folder.
                 Dim thumb_path As String = CachePath(ParentForm.PATH, photoset_title & "\" & photo_id & "_" & secret_id & "_s.jpg")
