@@ -25,7 +25,7 @@ Partial Class MainForm
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator
-        Me.DeleteTabToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.PreferencesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.PhotosetsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip
@@ -76,7 +76,7 @@ Partial Class MainForm
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripSeparator2, Me.DeleteTabToolStripMenuItem, Me.PhotosetsToolStripMenuItem, Me.ToolStripSeparator1})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripSeparator2, Me.PreferencesToolStripMenuItem, Me.PhotosetsToolStripMenuItem, Me.ToolStripSeparator1})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(158, 82)
         '
@@ -91,11 +91,11 @@ Partial Class MainForm
         Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
         Me.ToolStripSeparator2.Size = New System.Drawing.Size(154, 6)
         '
-        'DeleteTabToolStripMenuItem
+        'PreferencesToolStripMenuItem
         '
-        Me.DeleteTabToolStripMenuItem.Name = "DeleteTabToolStripMenuItem"
-        Me.DeleteTabToolStripMenuItem.Size = New System.Drawing.Size(157, 22)
-        Me.DeleteTabToolStripMenuItem.Text = "Preferences"
+        Me.PreferencesToolStripMenuItem.Name = "PreferencesToolStripMenuItem"
+        Me.PreferencesToolStripMenuItem.Size = New System.Drawing.Size(157, 22)
+        Me.PreferencesToolStripMenuItem.Text = "Preferences"
         '
         'PhotosetsToolStripMenuItem
         '
@@ -433,7 +433,7 @@ Partial Class MainForm
     Public WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Public WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
     Public WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
-    Public WithEvents DeleteTabToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents PreferencesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
     Public WithEvents SetsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Public WithEvents menuItem As System.Windows.Forms.ToolStripMenuItem

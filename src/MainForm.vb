@@ -32,8 +32,6 @@ Public Class MainForm
             System.Diagnostics.EventLog.CreateEventSource(New System.Diagnostics.EventSourceCreationData(Application.ProductName, "Application"))
         End If
 
-        Dim myArgs As String() = Environment.GetCommandLineArgs()
-
         ELog.WriteEntry("FlickrCrawler Started")
     End Sub
     ''' <summary>
@@ -141,27 +139,27 @@ Public Class MainForm
         Dim myArchivalSettings As New XmlDocument()
         Dim tmpStr As String = "<settings>"
         If Me.cbDetails.Checked Then
-            tmpStr = tmpStr & "<" & CStr("small") & "/>"
+            tmpStr = tmpStr & "<small/>"
         End If
         If Me.cbComments.Checked Then
-            tmpStr = tmpStr & "<" & CStr("medium") & "/>"
+            tmpStr = tmpStr & "<medium/>"
         End If
         If Me.cbSmall.Checked Then
-            tmpStr = tmpStr & "<" & CStr("large") & "/>"
+            tmpStr = tmpStr & "<large/>"
         End If
         If Me.cbOriginal.Checked Then
-            tmpStr = tmpStr & "<" & CStr("original") & "/>"
+            tmpStr = tmpStr & "<original/>"
         End If
         If Me.cbLarge.Checked Then
-            tmpStr = tmpStr & "<" & CStr("details") & "/>"
+            tmpStr = tmpStr & "<details/>"
         End If
         If Me.cbMedium.Checked Then
-            tmpStr = tmpStr & "<" & CStr("comments") & "/>"
+            tmpStr = tmpStr & "<comments/>"
         End If
         If Me.cbDeleteLocalPhoto.Checked Then
-            tmpStr = tmpStr & "<" & CStr("delete_local") & "/>"
+            tmpStr = tmpStr & "<delete_local/>"
         End If
-        tmpStr = tmpStr & "<" & CStr("max_threads") & ">" & CStr(Me.MaxThreads.Value) & "</" & CStr("max_threads") & ">"
+        tmpStr = tmpStr & "<max_threads>" & CStr(Me.MaxThreads.Value) & "</max_threads>"
 
         myArchivalSettings.LoadXml(tmpStr & "</settings>")
         myArchivalSettings.Save(Me.PATH & "\FlickrCrawlerData.xml")
@@ -235,7 +233,7 @@ Public Class MainForm
                     Dim myPhotoSetRequest As System.Net.WebRequest = System.Net.WebRequest.Create(url)
                     myPhotoSetRequest.Method = "GET"
                     Dim myPhotoSetResponse As System.IO.StreamReader = New System.IO.StreamReader(myPhotoSetRequest.GetResponse.GetResponseStream())
-                    Dim rawFlickrSetIndex As Object = myPhotoSetResponse.ReadToEnd
+                    Dim rawFlickrSetIndex As String = myPhotoSetResponse.ReadToEnd
                     myPhotoSetResponse.Close()
                     myFlickrSets.LoadXml(rawFlickrSetIndex)
                     myFlickrSets.Save(Me.PATH & "\photosets_flickr.xml")
@@ -247,7 +245,7 @@ Public Class MainForm
             Dim myPhotoSetRequest As System.Net.WebRequest = System.Net.WebRequest.Create(url)
             myPhotoSetRequest.Method = "GET"
             Dim myPhotoSetResponse As System.IO.StreamReader = New System.IO.StreamReader(myPhotoSetRequest.GetResponse.GetResponseStream())
-            Dim rawFlickrSetIndex As Object = myPhotoSetResponse.ReadToEnd
+            Dim rawFlickrSetIndex As String = myPhotoSetResponse.ReadToEnd
             myPhotoSetResponse.Close()
             myFlickrSets.LoadXml(rawFlickrSetIndex)
             myFlickrSets.Save(Me.PATH & "\photosets_flickr.xml")
@@ -266,16 +264,16 @@ Public Class MainForm
         If FlickrSetsLoaded = False Then
             myFlickrSets = GetPhotoSetIndex(getPhotoSetsURL)
             For Each mySet As XmlElement In myFlickrSets.SelectNodes("//photoset")
-                Dim ObjectString As Object = ReplaceSpecialChars(mySet.SelectSingleNode("title").InnerText)
-                Dim NewFlickrSetMenuItem As ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Add(ObjectString & " (" & mySet.SelectSingleNode("@photos").InnerText & ")")
+                Dim SetTitle As String = ReplaceSpecialChars(mySet.SelectSingleNode("title").InnerText)
+                Dim NewFlickrSetMenuItem As ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Add(SetTitle & " (" & mySet.SelectSingleNode("@photos").InnerText & ")")
                 AddHandler NewFlickrSetMenuItem.Click, AddressOf menuItem_Click
                 ' Tag holds the set id and Name the cleaned title; menuItem_Click and
                 ' ArchiveAllSets read both back from the menu item.
                 NewFlickrSetMenuItem.Tag = mySet.SelectSingleNode("@id").InnerText
-                NewFlickrSetMenuItem.Name = ObjectString
+                NewFlickrSetMenuItem.Name = SetTitle
                 ' One folder per set is created under PATH, named by the cleaned title.
-                If Not IO.Directory.Exists(Me.PATH & "\" & ObjectString) Then
-                    IO.Directory.CreateDirectory(Me.PATH & "\" & ObjectString)
+                If Not IO.Directory.Exists(Me.PATH & "\" & SetTitle) Then
+                    IO.Directory.CreateDirectory(Me.PATH & "\" & SetTitle)
                 End If
             Next
             Me.TabControl1.TabPages.Add(myPhotoSetTab)
@@ -299,10 +297,10 @@ Public Class MainForm
 
     Public Sub menuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim myButtonClick As New ProgressBar()
+        Dim newProgressbar As New ProgressBar()
         ' sender is late bound; its Name and Tag are the title and id set in ReloadSets.
-        Call SetupSetInfo(myButtonClick, sender.Name, sender.Tag)
-        myButtonClick.Show()
+        Call SetupSetInfo(newProgressbar, sender.Name, sender.Tag)
+        newProgressbar.Show()
     End Sub
 
     Friend Sub AddPhotoTab(ByVal PhotoSetID As String, ByVal PhotoSetTitle As String)
@@ -365,9 +363,9 @@ Public Class MainForm
         Dim myRequest As System.Net.WebRequest = System.Net.WebRequest.Create(url)
         myRequest.Method = "GET"
         Dim myResponse As System.IO.StreamReader = New System.IO.StreamReader(myRequest.GetResponse.GetResponseStream())
-        Dim myXmlReader As Object = myResponse.ReadToEnd
+        Dim myXmlResponse As String = myResponse.ReadToEnd
         myResponse.Close()
-        myFlickrUser.LoadXml(myXmlReader)
+        myFlickrUser.LoadXml(myXmlResponse)
         myFlickrUser.Save(Me.PATH & "\FlickrCrawlerUserInfo.xml")
         Return myFlickrUser
     End Function
@@ -384,7 +382,7 @@ Public Class MainForm
     ''' </summary>
     Public Sub ArchiveAllSets()
         ' Every menu item is a set; set number set_cursor is menu item set_cursor - 1.
-        Dim NumFlickrSets As Integer = CInt(Me.SetsToolStripMenuItem.DropDownItems.Count)
+        Dim NumFlickrSets As Integer = Me.SetsToolStripMenuItem.DropDownItems.Count
         Dim NumThreadAllowed As Long = MaxThreads.Value
         Dim set_cursor As Integer
 
@@ -400,10 +398,10 @@ Public Class MainForm
                 Dim myMenuItem As System.Windows.Forms.ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Item(set_cursor - 1)
 
                 If Not myMenuItem Is Nothing Then
-                    Dim newButton As New ProgressBar()
-                    Call SetupSetInfo(newButton, myMenuItem.Name, myMenuItem.Tag)
-                    newButton.MySetInfo.ArchiveSet = True
-                    newButton.Show()
+                    Dim newProgressbar As New ProgressBar()
+                    Call SetupSetInfo(newProgressbar, myMenuItem.Name, myMenuItem.Tag)
+                    newProgressbar.MySetInfo.ArchiveSet = True
+                    newProgressbar.Show()
                 End If
             Next
 
@@ -423,10 +421,10 @@ Public Class MainForm
             For set_cursor = 1 To NumFlickrSets
                 Dim myMenuItem As System.Windows.Forms.ToolStripMenuItem = Me.SetsToolStripMenuItem.DropDownItems.Item(set_cursor - 1)
 
-                Dim newButton As New ProgressBar()
-                Call SetupSetInfo(newButton, myMenuItem.Name, myMenuItem.Tag)
-                newButton.MySetInfo.ArchiveSet = True
-                newButton.Show()
+                Dim newProgressbar As New ProgressBar()
+                Call SetupSetInfo(newProgressbar, myMenuItem.Name, myMenuItem.Tag)
+                newProgressbar.MySetInfo.ArchiveSet = True
+                newProgressbar.Show()
             Next
             ThreadCycle = 1
             ThreadStart = 1
@@ -478,7 +476,7 @@ Public Class MainForm
         Me.ToolStripProgressBar1.Maximum = 0
     End Sub
 
-    Private Sub DeleteTabToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteTabToolStripMenuItem.Click
+    Private Sub PreferencesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreferencesToolStripMenuItem.Click
         Me.TabControl1.SelectedTab = Me.TabControl1.TabPages(0)
     End Sub
 

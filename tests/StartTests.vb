@@ -64,7 +64,7 @@ Public Class StartTests
                  Dim form As MainForm = StartAsAlice(NewFolder())
                  Answer = DialogResult.Cancel
                  form.PhotosetsToolStripMenuItem.PerformClick()
-                 For Each item As ToolStripMenuItem In {form.ConfigurationToolStripMenuItem, form.DeleteTabToolStripMenuItem}
+                 For Each item As ToolStripMenuItem In {form.ConfigurationToolStripMenuItem, form.PreferencesToolStripMenuItem}
                      form.TabControl1.SelectedIndex = 1
                      item.PerformClick()
                      Assert.Equal(0, form.TabControl1.SelectedIndex)
